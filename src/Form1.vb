@@ -37,6 +37,7 @@ Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         InitDataGrids()
+        LoadSampleData()
         CenterModel()
     End Sub
 
@@ -575,7 +576,7 @@ Public Class Form1
         Dim idx = 0
 
         ' サイズ行読み取り
-        Dim sizeLine = lines(idx).Split(","c, StringSplitOptions.None)
+        Dim sizeLine = lines(idx).Split(","c)
         Dim nNode = CInt(sizeLine(0))
         Dim nElem = CInt(sizeLine(1))
         Dim nMat = CInt(sizeLine(2))
@@ -592,28 +593,28 @@ Public Class Form1
 
         ' 節点追加
         For i = 0 To nNode - 1
-            Dim parts = lines(idx).Split(","c, StringSplitOptions.None)
+            Dim parts = lines(idx).Split(","c)
             dgvNodes.Rows.Add(parts(0), parts(1), parts(2))
             idx += 1
         Next
 
         ' 要素追加
         For i = 0 To nElem - 1
-            Dim parts = lines(idx).Split(","c, StringSplitOptions.None)
+            Dim parts = lines(idx).Split(","c)
             dgvElements.Rows.Add(parts(0), parts(1), parts(2), parts(3))
             idx += 1
         Next
 
         ' 材料追加
         For i = 0 To nMat - 1
-            Dim parts = lines(idx).Split(","c, StringSplitOptions.None)
+            Dim parts = lines(idx).Split(","c)
             dgvMaterials.Rows.Add(parts(0), parts(1), parts(2), parts(3))
             idx += 1
         Next
 
         ' 拘束追加
         For i = 0 To nSup - 1
-            Dim parts = lines(idx).Split(","c, StringSplitOptions.None)
+            Dim parts = lines(idx).Split(","c)
             dgvSupports.Rows.Add(parts(0), parts(1), parts(2), parts(3), parts(4), parts(5), parts(6))
             idx += 1
         Next
@@ -621,7 +622,7 @@ Public Class Form1
         ' 荷重追加
         If nLoad > 0 Then
             For i = 0 To nLoad - 1
-                Dim parts = lines(idx).Split(","c, StringSplitOptions.None)
+                Dim parts = lines(idx).Split(","c)
                 dgvLoads.Rows.Add(parts(0), parts(1), parts(2), parts(3))
                 idx += 1
             Next
@@ -790,7 +791,7 @@ Public Class Form1
                 Dim startCol As Integer = dgv.CurrentCell.ColumnIndex
 
                 For i = 0 To lines.Length - 1
-                    Dim cells() As String = lines(i).Split(vbTab, StringSplitOptions.None)
+                    Dim cells() As String = lines(i).Split(New String() {vbTab}, StringSplitOptions.None)
                     For j = 0 To cells.Length - 1
                         Dim rowIdx As Integer = startRow + i
                         Dim colIdx As Integer = startCol + j
