@@ -137,9 +137,9 @@ Public Class Form1
         Dim modelHeight As Single = maxY - minY
 
         ' Also catches a table with no real rows: min stays above max, so the width is negative. A
-        ' frame lying on one horizontal or vertical line also returns here and keeps the previous
-        ' scale and offset.
-        If modelWidth <= 0 OrElse modelHeight <= 0 Then Return
+        ' single node returns too. A frame on one horizontal or vertical line is fitted by its
+        ' length: the zero side's scale is infinite, and Math.Min takes the other one.
+        If modelWidth <= 0 AndAlso modelHeight <= 0 Then Return
 
         ' 余白を考慮
         Dim margin As Single = 40
@@ -362,12 +362,9 @@ Public Class Form1
                     If supRow.IsNewRow Then Continue For
                     Dim nodeIndex As Integer = 0
                     If Integer.TryParse(Convert.ToString(supRow.Cells(0).Value), nodeIndex) Then
-                        ' Supports find their node by row position (number minus one), not through
-                        ' the node-number lookup used for members and loads. Symbols land on the
-                        ' right node only while node numbers run 1, 2, 3… in row order.
-                        If nodeIndex > 0 AndAlso nodeIndex <= dgvNodes.Rows.Count Then
-                            Dim nx As Single = CSng(dgvNodes.Rows(nodeIndex - 1).Cells(1).Value)
-                            Dim ny As Single = CSng(dgvNodes.Rows(nodeIndex - 1).Cells(2).Value)
+                        If nodeMap.ContainsKey(nodeIndex) Then
+                            Dim nx As Single = CSng(nodeMap(nodeIndex).Cells(1).Value)
+                            Dim ny As Single = CSng(nodeMap(nodeIndex).Cells(2).Value)
                             Dim sx As Single = nx * scaleFactor + offsetX
                             Dim sy As Single = -ny * scaleFactor + offsetY
 
@@ -429,6 +426,7 @@ Public Class Form1
 
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
+        PictureBox1.Focus()
         If e.Button = MouseButtons.Left Then
             isDragging = True
             lastMouse = e.Location
@@ -735,11 +733,11 @@ Public Class Form1
             For ie = 0 To nSup - 1
                 Dim supNode As Integer = CInt(dgvSupports.Rows(ie).Cells(0).Value)
                 Dim fx As Integer = CInt(dgvSupports.Rows(ie).Cells(1).Value)
-                Dim ux As Integer = CInt(dgvSupports.Rows(ie).Cells(2).Value)
+                Dim ux As Double = CDbl(dgvSupports.Rows(ie).Cells(2).Value)
                 Dim fy As Integer = CInt(dgvSupports.Rows(ie).Cells(3).Value)
-                Dim uy As Integer = CInt(dgvSupports.Rows(ie).Cells(4).Value)
+                Dim uy As Double = CDbl(dgvSupports.Rows(ie).Cells(4).Value)
                 Dim fth As Integer = CInt(dgvSupports.Rows(ie).Cells(5).Value)
-                Dim uth As Integer = CInt(dgvSupports.Rows(ie).Cells(6).Value)
+                Dim uth As Double = CDbl(dgvSupports.Rows(ie).Cells(6).Value)
                 PrintLine(1, CStr(supNode) & ",  " & CStr(fx) & ",  " & ux.ToString("0.0") & ",  " & CStr(fy) & ",  " & uy.ToString("0.0") & ",  " & CStr(fth) & ",  " & uth.ToString("0.0"))
             Next
 
@@ -763,7 +761,7 @@ Public Class Form1
     End Sub
 
     Private Sub dgv_KeyDown_CopyPaste(sender As Object, e As KeyEventArgs) _
-    Handles dgvNodes.KeyDown, dgvElements.KeyDown, dgvSupports.KeyDown, dgvLoads.KeyDown
+    Handles dgvNodes.KeyDown, dgvElements.KeyDown, dgvMaterials.KeyDown, dgvSupports.KeyDown, dgvLoads.KeyDown
 
         Dim dgv As DataGridView = CType(sender, DataGridView)
 

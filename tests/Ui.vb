@@ -21,8 +21,9 @@ Friend Module Ui
         target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
     End Sub
 
-    Function Rows(grid As DataGridView) As Integer
-        Return grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)
+    ''' <summary>The rows of the five grids, less their new-row placeholders.</summary>
+    Function Counts(f As Form1) As Integer()
+        Return {f.dgvNodes, f.dgvElements, f.dgvMaterials, f.dgvSupports, f.dgvLoads}.Select(Function(g) g.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)).ToArray()
     End Function
 
     ''' <summary>
