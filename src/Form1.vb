@@ -122,10 +122,10 @@ Public Class Form1
 
         For Each row As DataGridViewRow In dgvNodes.Rows
             If row.IsNewRow Then Continue For
-            ' Every node row must hold numeric X and Y here; CSng throws on empty or non-numeric
-            ' cells.
-            Dim x = CSng(row.Cells(1).Value)
-            Dim y = CSng(row.Cells(2).Value)
+            ' Rows whose X or Y is empty or not numeric are left out, as Paint leaves them out.
+            Dim x, y As Single
+            If Not Single.TryParse(Convert.ToString(row.Cells(1).Value), x) OrElse
+                Not Single.TryParse(Convert.ToString(row.Cells(2).Value), y) Then Continue For
             minX = Math.Min(minX, x)
             maxX = Math.Max(maxX, x)
             minY = Math.Min(minY, y)
@@ -335,11 +335,12 @@ Public Class Form1
                             g.DrawEllipse(penElemBg, rectE)
 
                             ' テキストを描画（中心揃え）
-                            Dim sf As New StringFormat With {
+                            Using sf As New StringFormat With {
                                 .Alignment = StringAlignment.Center,
                                 .LineAlignment = StringAlignment.Center
                             }
-                            g.DrawString(elemID, fontNode, brushElem, rectE, sf)
+                                g.DrawString(elemID, fontNode, brushElem, rectE, sf)
+                            End Using
                         End If
                     End If
                 Next
@@ -361,10 +362,11 @@ Public Class Form1
                 For Each supRow As DataGridViewRow In dgvSupports.Rows
                     If supRow.IsNewRow Then Continue For
                     Dim nodeIndex As Integer = 0
+                    Dim nx, ny As Single
                     If Integer.TryParse(Convert.ToString(supRow.Cells(0).Value), nodeIndex) Then
-                        If nodeMap.ContainsKey(nodeIndex) Then
-                            Dim nx As Single = CSng(nodeMap(nodeIndex).Cells(1).Value)
-                            Dim ny As Single = CSng(nodeMap(nodeIndex).Cells(2).Value)
+                        If nodeMap.ContainsKey(nodeIndex) AndAlso
+                            Single.TryParse(Convert.ToString(nodeMap(nodeIndex).Cells(1).Value), nx) AndAlso
+                            Single.TryParse(Convert.ToString(nodeMap(nodeIndex).Cells(2).Value), ny) Then
                             Dim sx As Single = nx * scaleFactor + offsetX
                             Dim sy As Single = -ny * scaleFactor + offsetY
 
@@ -673,88 +675,94 @@ Public Class Form1
         SaveFileDialog1.Filter = "データファイル(*.dat)|*.dat"
         If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             fname = SaveFileDialog1.FileName
-            ' The output uses file number 1 and is closed at the end of this block. No other file
-            ' may hold number 1 meanwhile.
+            ' The output uses file number 1 and is closed in Finally. A cell that fails to convert
+            ' is reported and ends the export. No other file may hold number 1 meanwhile.
             FileOpen(1, fname, OpenMode.Output)
+            Try
 
 
-            ' 「サイズ行」と「データ行」を書き出し
-            ' サイズ行
-            Dim nNode = dgvNodes.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
-            Dim nElem = dgvElements.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
-            Dim nMat = dgvMaterials.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
-            Dim nSup = dgvSupports.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
-            Dim nLoad = dgvLoads.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
-            ' The FEM file uses the same section order as the CSV, with ",  " between fields.
-            PrintLine(1, CStr(nNode) & ",  " & CStr(nElem) & ",  " & CStr(nMat) & ",  " & CStr(nSup) & ",  " & CStr(nLoad))
+                ' 「サイズ行」と「データ行」を書き出し
+                ' サイズ行
+                Dim nNode = dgvNodes.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
+                Dim nElem = dgvElements.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
+                Dim nMat = dgvMaterials.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
+                Dim nSup = dgvSupports.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
+                Dim nLoad = dgvLoads.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Count()
+                ' The FEM file uses the same section order as the CSV, with ",  " between fields.
+                PrintLine(1, CStr(nNode) & ",  " & CStr(nElem) & ",  " & CStr(nMat) & ",  " & CStr(nSup) & ",  " & CStr(nLoad))
 
-            ' 節点データ
-            For i = 0 To nNode - 1
-                nn = CInt(dgvNodes.Rows(i).Cells(0).Value)
-                x = CSng(dgvNodes.Rows(i).Cells(1).Value)
-                y = CSng(dgvNodes.Rows(i).Cells(2).Value)
-                PrintLine(1, CStr(nn) & ",  " & x.ToString("0.00000e+00") & ",  " & y.ToString("0.00000e+00"))
-            Next
-            ' 部材データ
-            Dim materialData As New Dictionary(Of Integer, (E As Single, A As Single, I As Single))
-            For Each row As DataGridViewRow In dgvMaterials.Rows
-                If row.IsNewRow Then Continue For
-                Dim matNo As Integer = CInt(row.Cells(0).Value)
-                Dim E As Single = CSng(row.Cells(1).Value)
-                Dim A As Single = CSng(row.Cells(2).Value)
-                Dim inertia As Single = CSng(row.Cells(3).Value)
-                materialData(matNo) = (E, A, inertia)
-            Next
+                ' 節点データ
+                For i = 0 To nNode - 1
+                    nn = CInt(dgvNodes.Rows(i).Cells(0).Value)
+                    x = CSng(dgvNodes.Rows(i).Cells(1).Value)
+                    y = CSng(dgvNodes.Rows(i).Cells(2).Value)
+                    PrintLine(1, CStr(nn) & ",  " & x.ToString("0.00000e+00") & ",  " & y.ToString("0.00000e+00"))
+                Next
+                ' 部材データ
+                Dim materialData As New Dictionary(Of Integer, (E As Single, A As Single, I As Single))
+                For Each row As DataGridViewRow In dgvMaterials.Rows
+                    If row.IsNewRow Then Continue For
+                    Dim matNo As Integer = CInt(row.Cells(0).Value)
+                    Dim E As Single = CSng(row.Cells(1).Value)
+                    Dim A As Single = CSng(row.Cells(2).Value)
+                    Dim inertia As Single = CSng(row.Cells(3).Value)
+                    materialData(matNo) = (E, A, inertia)
+                Next
 
-            For j = 0 To nElem - 1
-                ie = CInt(dgvElements.Rows(j).Cells(0).Value)
-                nj = CInt(dgvElements.Rows(j).Cells(1).Value)
-                je = CInt(dgvElements.Rows(j).Cells(2).Value)
-                section = CInt(dgvElements.Rows(j).Cells(3).Value)
+                For j = 0 To nElem - 1
+                    ie = CInt(dgvElements.Rows(j).Cells(0).Value)
+                    nj = CInt(dgvElements.Rows(j).Cells(1).Value)
+                    je = CInt(dgvElements.Rows(j).Cells(2).Value)
+                    section = CInt(dgvElements.Rows(j).Cells(3).Value)
 
-                ' 材料データ取得
-                Dim val As (Double, Double, Double) = materialData(section)
+                    ' 材料データ取得
+                    Dim val As (Double, Double, Double) = materialData(section)
 
-                PrintLine(1, CStr(ie) & ",  " & CStr(nj) & ",  " & CStr(je) & ",  " & CStr(section))
-            Next
+                    PrintLine(1, CStr(ie) & ",  " & CStr(nj) & ",  " & CStr(je) & ",  " & CStr(section))
+                Next
 
-            ' 材料データ出力
-            For Each row As DataGridViewRow In dgvMaterials.Rows
-                If row.IsNewRow Then Continue For
-                Dim matNo As Integer = CInt(row.Cells(0).Value)
-                Dim E As Single = CSng(row.Cells(1).Value)
-                Dim A As Single = CSng(row.Cells(2).Value)
-                Dim inertia As Single = CSng(row.Cells(3).Value)
-                ' "0.00000e+00" gives six significant digits, e.g. 205000 becomes 2.05000e+05.
-                PrintLine(1, CStr(matNo) & ",  " & E.ToString("0.00000e+00") & ",  " & A.ToString("0.00000e+00") & ",  " & inertia.ToString("0.00000e+00"))
-            Next
+                ' 材料データ出力
+                For Each row As DataGridViewRow In dgvMaterials.Rows
+                    If row.IsNewRow Then Continue For
+                    Dim matNo As Integer = CInt(row.Cells(0).Value)
+                    Dim E As Single = CSng(row.Cells(1).Value)
+                    Dim A As Single = CSng(row.Cells(2).Value)
+                    Dim inertia As Single = CSng(row.Cells(3).Value)
+                    ' "0.00000e+00" gives six significant digits, e.g. 205000 becomes 2.05000e+05.
+                    PrintLine(1, CStr(matNo) & ",  " & E.ToString("0.00000e+00") & ",  " & A.ToString("0.00000e+00") & ",  " & inertia.ToString("0.00000e+00"))
+                Next
 
-            ' 拘束節点データ
-            For ie = 0 To nSup - 1
-                Dim supNode As Integer = CInt(dgvSupports.Rows(ie).Cells(0).Value)
-                Dim fx As Integer = CInt(dgvSupports.Rows(ie).Cells(1).Value)
-                Dim ux As Double = CDbl(dgvSupports.Rows(ie).Cells(2).Value)
-                Dim fy As Integer = CInt(dgvSupports.Rows(ie).Cells(3).Value)
-                Dim uy As Double = CDbl(dgvSupports.Rows(ie).Cells(4).Value)
-                Dim fth As Integer = CInt(dgvSupports.Rows(ie).Cells(5).Value)
-                Dim uth As Double = CDbl(dgvSupports.Rows(ie).Cells(6).Value)
-                PrintLine(1, CStr(supNode) & ",  " & CStr(fx) & ",  " & ux.ToString("0.0") & ",  " & CStr(fy) & ",  " & uy.ToString("0.0") & ",  " & CStr(fth) & ",  " & uth.ToString("0.0"))
-            Next
+                ' 拘束節点データ
+                For ie = 0 To nSup - 1
+                    Dim supNode As Integer = CInt(dgvSupports.Rows(ie).Cells(0).Value)
+                    Dim fx As Integer = CInt(dgvSupports.Rows(ie).Cells(1).Value)
+                    Dim ux As Double = CDbl(dgvSupports.Rows(ie).Cells(2).Value)
+                    Dim fy As Integer = CInt(dgvSupports.Rows(ie).Cells(3).Value)
+                    Dim uy As Double = CDbl(dgvSupports.Rows(ie).Cells(4).Value)
+                    Dim fth As Integer = CInt(dgvSupports.Rows(ie).Cells(5).Value)
+                    Dim uth As Double = CDbl(dgvSupports.Rows(ie).Cells(6).Value)
+                    PrintLine(1, CStr(supNode) & ",  " & CStr(fx) & ",  " & ux.ToString("0.0##########") & ",  " & CStr(fy) & ",  " & uy.ToString("0.0##########") & ",  " & CStr(fth) & ",  " & uth.ToString("0.0##########"))
+                Next
 
-            ' 荷重データ
-            For ie = 0 To nLoad - 1
-                nt = CInt(dgvLoads.Rows(ie).Cells(0).Value)
-                tex = CDbl(dgvLoads.Rows(ie).Cells(1).Value)
-                tey = CDbl(dgvLoads.Rows(ie).Cells(2).Value)
-                tmt = CDbl(dgvLoads.Rows(ie).Cells(3).Value)
-                PrintLine(1, CStr(nt) & ",  " & tex.ToString("0.00000e+00") & ",  " & tey.ToString("0.00000e+00") & ", " & tmt.ToString("0.00000e+00"))
-            Next
+                ' 荷重データ
+                For ie = 0 To nLoad - 1
+                    nt = CInt(dgvLoads.Rows(ie).Cells(0).Value)
+                    tex = CDbl(dgvLoads.Rows(ie).Cells(1).Value)
+                    tey = CDbl(dgvLoads.Rows(ie).Cells(2).Value)
+                    tmt = CDbl(dgvLoads.Rows(ie).Cells(3).Value)
+                    PrintLine(1, CStr(nt) & ",  " & tex.ToString("0.00000e+00") & ",  " & tey.ToString("0.00000e+00") & ", " & tmt.ToString("0.00000e+00"))
+                Next
 
-            'コメント記録
-            Dim fileName As String = System.IO.Path.GetFileName(fname)
-            PrintLine(1, "Rm2D Data( " & fileName & " )")
+                'コメント記録
+                Dim fileName As String = System.IO.Path.GetFileName(fname)
+                PrintLine(1, "Rm2D Data( " & fileName & " )")
 
-            FileClose(1)
+            Catch ex As Exception
+                MessageBox.Show("FEMデータ書き込み失敗：" & ex.Message)
+                Return
+            Finally
+                FileClose(1)
+            End Try
             MessageBox.Show("FEMデータ書き込み完了：" & fname)
 
         End If

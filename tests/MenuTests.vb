@@ -41,12 +41,16 @@ Public Class MenuTests
         Dim file = Path.Combine(dir, "frame.dat")
         Using f = Start()
             f.dgvSupports(2, 0).Value = 2.5
+            f.dgvSupports(6, 0).Value = 0.0012
             Dim said = Answering(Sub() f.出力ToolStripMenuItem.PerformClick(), Choose(file, "Save"), Press("OK"))
             Assert.Equal("FEMデータ書き込み完了：" & file, said(1))
+            f.dgvNodes(1, 2).Value = ""
+            said = Answering(Sub() f.出力ToolStripMenuItem.PerformClick(), Choose(Path.Combine(dir, "blank.dat"), "Save"), Press("OK"))
+            Assert.StartsWith("FEMデータ書き込み失敗：", said(1))
         End Using
         Assert.Equal({"3,  2,  1,  2,  1", "1,  0.00000e+00,  0.00000e+00", "2,  1.00000e+03,  1.00000e+03", "3,  2.00000e+03,  0.00000e+00",
                       "1,  1,  2,  1", "2,  2,  3,  1", "1,  2.05000e+05,  1.00000e+02,  8.33333e+02",
-                      "1,  1,  2.5,  1,  0.0,  1,  0.0", "3,  1,  0.0,  1,  0.0,  0,  0.0",
+                      "1,  1,  2.5,  1,  0.0,  1,  0.0012", "3,  1,  0.0,  1,  0.0,  0,  0.0",
                       "2,  2.00000e+02,  0.00000e+00, 0.00000e+00", "Rm2D Data( frame.dat )"}, System.IO.File.ReadAllLines(file))
     End Sub
 

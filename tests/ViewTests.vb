@@ -7,6 +7,13 @@ Public Class ViewTests
             f.dgvNodes.EditingControl.Text = "4000"
             f.dgvNodes.EndEdit()
             Assert.Equal(538.0 / 4000, Field(f, "scaleFactor"), 4)
+            f.dgvNodes(2, 2).Value = "0" ' text, as a loaded CSV holds it
+            f.dgvNodes.CurrentCell = f.dgvNodes(2, 2)
+            f.dgvNodes.BeginEdit(False)
+            f.dgvNodes.EditingControl.Text = ""
+            f.dgvNodes.EndEdit()
+            Assert.Equal((f.PictureBox1.Height - 40) / 1000.0, Field(f, "scaleFactor"), 4)
+            Painted(f).Dispose()
         End Using
     End Sub
 
