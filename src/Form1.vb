@@ -294,10 +294,9 @@ Public Class Form1
         g.Restore(state)
 
         ' 要素番号・節点番号表示
-        Using fontElem = New Font("Tahoma", 12, FontStyle.Bold, GraphicsUnit.Pixel),
-          fontNode = New Font("Tahoma", 11, FontStyle.Regular, GraphicsUnit.Pixel)
-            Using brushText = New SolidBrush(Color.Black),
-            brushElem = New SolidBrush(Color.Blue),
+        Using fontNode = New Font("Tahoma", 12, FontStyle.Bold, GraphicsUnit.Pixel),
+          fontElem = New Font("Tahoma", 11, FontStyle.Regular, GraphicsUnit.Pixel)
+            Using brushElem = New SolidBrush(Color.Blue),
             brushElemBg = New SolidBrush(Color.White),
             penElemBg = New Pen(Color.Black, 1.2F)
                 ' 要素中央に番号（白丸付き）
@@ -327,7 +326,7 @@ Public Class Form1
                             Dim my = (sy1 + sy2) / 2
 
                             ' テキストサイズから楕円の大きさを決定（少し余白を持たせる）
-                            Dim textSize = g.MeasureString(elemID, fontNode)
+                            Dim textSize = g.MeasureString(elemID, fontElem)
                             Dim diameter = Math.Max(18.0F, Math.Max(textSize.Width, textSize.Height) + 6)
                             Dim rectE = New RectangleF(mx - diameter / 2, my - diameter / 2, diameter, diameter)
 
@@ -339,7 +338,7 @@ Public Class Form1
                                 .Alignment = StringAlignment.Center,
                                 .LineAlignment = StringAlignment.Center
                             }
-                                g.DrawString(elemID, fontNode, brushElem, rectE, sf)
+                                g.DrawString(elemID, fontElem, brushElem, rectE, sf)
                             End Using
                         End If
                     End If
@@ -353,7 +352,7 @@ Public Class Form1
                         Single.TryParse(Convert.ToString(kvp.Value.Cells(2).Value), y) Then
                         Dim sxNode = x * scaleFactor + offsetX
                         Dim syNode = -y * scaleFactor + offsetY
-                        g.DrawString(nodeId, fontElem, Brushes.DarkGreen, sxNode + 8, syNode + 8)
+                        g.DrawString(nodeId, fontNode, Brushes.DarkGreen, sxNode + 8, syNode + 8)
                     End If
                 Next
 
