@@ -357,15 +357,15 @@ Public Class Form1
                 Next
 
                 ' === 拘束節点の描画 ===
-                Dim supportSize As Single = 14 * 1.0F
+                Dim supportSize As Single = 14
                 For Each supRow As DataGridViewRow In dgvSupports.Rows
                     If supRow.IsNewRow Then Continue For
-                    Dim nodeIndex As Integer = 0
+                    Dim nodeId As Integer = 0
                     Dim nx, ny As Single
-                    If Integer.TryParse(Convert.ToString(supRow.Cells(0).Value), nodeIndex) Then
-                        If nodeMap.ContainsKey(nodeIndex) AndAlso
-                            Single.TryParse(Convert.ToString(nodeMap(nodeIndex).Cells(1).Value), nx) AndAlso
-                            Single.TryParse(Convert.ToString(nodeMap(nodeIndex).Cells(2).Value), ny) Then
+                    If Integer.TryParse(Convert.ToString(supRow.Cells(0).Value), nodeId) Then
+                        If nodeMap.ContainsKey(nodeId) AndAlso
+                            Single.TryParse(Convert.ToString(nodeMap(nodeId).Cells(1).Value), nx) AndAlso
+                            Single.TryParse(Convert.ToString(nodeMap(nodeId).Cells(2).Value), ny) Then
                             Dim sx As Single = nx * scaleFactor + offsetX
                             Dim sy As Single = -ny * scaleFactor + offsetY
 
@@ -379,38 +379,30 @@ Public Class Form1
                             If fxFlag Then
                                 ' Screen y grows downward, so "sy +" points below the node.
                                 Dim pFx As New PointF(sx - supportSize * 0.2F, sy)
-                                Dim pDown As New PointF(sx - supportSize * 1.2F, sy - supportSize * 0.6F)
-                                Dim pUp As New PointF(sx - supportSize * 1.2F, sy + supportSize * 0.6F)
-                                g.DrawPolygon(Pens.Green, New PointF() {pFx, pDown, pUp})
+                                Dim pUp As New PointF(sx - supportSize * 1.2F, sy - supportSize * 0.6F)
+                                Dim pDown As New PointF(sx - supportSize * 1.2F, sy + supportSize * 0.6F)
+                                g.DrawPolygon(Pens.Green, New PointF() {pFx, pUp, pDown})
                             End If
 
                             ' --- Y方向拘束: 節点の下に三角形 ---
                             If fyFlag Then
                                 Dim pY As New PointF(sx, sy + supportSize * 0.2F) ' 先端側
-                                Dim pUL As New PointF(sx - supportSize * 0.6F, sy + supportSize * 1.2F)
-                                Dim pUR As New PointF(sx + supportSize * 0.6F, sy + supportSize * 1.2F)
-                                g.DrawPolygon(Pens.Green, New PointF() {pY, pUL, pUR})
+                                Dim pDownL As New PointF(sx - supportSize * 0.6F, sy + supportSize * 1.2F)
+                                Dim pDownR As New PointF(sx + supportSize * 0.6F, sy + supportSize * 1.2F)
+                                g.DrawPolygon(Pens.Green, New PointF() {pY, pDownL, pDownR})
                             End If
 
                             ' --- 回転自由: 四角形を描く ---
-                            If fxFlag Then
-                                If fyFlag AndAlso Not fthFlag Then
-                                    Dim s As Single = supportSize * 0.9F
-                                    Dim rect2 As New RectangleF(sx - s / 2, sy - s / 2, s, s)
-                                    g.DrawRectangle(Pens.Green, rect2.X, rect2.Y, rect2.Width, rect2.Height)
-                                End If
+                            If fxFlag AndAlso fyFlag AndAlso Not fthFlag Then
+                                Dim s As Single = supportSize * 0.9F
+                                g.DrawRectangle(Pens.Green, sx - s / 2, sy - s / 2, s, s)
                             End If
 
                             ' --- 回転拘束(完全): 円を描く ---
-                            If fxFlag Then
-                                If fyFlag Then
-                                    If fthFlag Then
-                                        Dim sCircle As Single = supportSize * 1.0F
-                                        Using pCircle As New Pen(Color.Black, 1.2F)
-                                            g.DrawEllipse(pCircle, sx - sCircle / 2, sy - sCircle / 2, sCircle, sCircle)
-                                        End Using
-                                    End If
-                                End If
+                            If fxFlag AndAlso fyFlag AndAlso fthFlag Then
+                                Using pCircle As New Pen(Color.Black, 1.2F)
+                                    g.DrawEllipse(pCircle, sx - supportSize / 2, sy - supportSize / 2, supportSize, supportSize)
+                                End Using
                             End If
 
                         End If
