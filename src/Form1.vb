@@ -654,11 +654,11 @@ Public Class Form1
 
     Private Sub ExportFEMData()
         Dim fname As String
-        Dim nj As Integer
+        Dim ni As Integer
         Dim x As Single, y As Single
         Dim i As Integer
         Dim nn As Integer
-        Dim ie As Integer, je As Integer
+        Dim ie As Integer, nj As Integer
         Dim section As Integer
         Dim nt As Integer
         Dim tex As Double, tey As Double, tmt As Double
@@ -702,14 +702,14 @@ Public Class Form1
 
                 For j = 0 To nElem - 1
                     ie = CInt(dgvElements.Rows(j).Cells(0).Value)
-                    nj = CInt(dgvElements.Rows(j).Cells(1).Value)
-                    je = CInt(dgvElements.Rows(j).Cells(2).Value)
+                    ni = CInt(dgvElements.Rows(j).Cells(1).Value)
+                    nj = CInt(dgvElements.Rows(j).Cells(2).Value)
                     section = CInt(dgvElements.Rows(j).Cells(3).Value)
 
                     ' 材料データ取得
                     Dim val As (Double, Double, Double) = materialData(section)
 
-                    PrintLine(1, CStr(ie) & ",  " & CStr(nj) & ",  " & CStr(je) & ",  " & CStr(section))
+                    PrintLine(1, CStr(ie) & ",  " & CStr(ni) & ",  " & CStr(nj) & ",  " & CStr(section))
                 Next
 
                 ' 材料データ出力
@@ -724,23 +724,23 @@ Public Class Form1
                 Next
 
                 ' 拘束節点データ
-                For ie = 0 To nSup - 1
-                    Dim supNode As Integer = CInt(dgvSupports.Rows(ie).Cells(0).Value)
-                    Dim fx As Integer = CInt(dgvSupports.Rows(ie).Cells(1).Value)
-                    Dim ux As Double = CDbl(dgvSupports.Rows(ie).Cells(2).Value)
-                    Dim fy As Integer = CInt(dgvSupports.Rows(ie).Cells(3).Value)
-                    Dim uy As Double = CDbl(dgvSupports.Rows(ie).Cells(4).Value)
-                    Dim fth As Integer = CInt(dgvSupports.Rows(ie).Cells(5).Value)
-                    Dim uth As Double = CDbl(dgvSupports.Rows(ie).Cells(6).Value)
+                For i = 0 To nSup - 1
+                    Dim supNode As Integer = CInt(dgvSupports.Rows(i).Cells(0).Value)
+                    Dim fx As Integer = CInt(dgvSupports.Rows(i).Cells(1).Value)
+                    Dim ux As Double = CDbl(dgvSupports.Rows(i).Cells(2).Value)
+                    Dim fy As Integer = CInt(dgvSupports.Rows(i).Cells(3).Value)
+                    Dim uy As Double = CDbl(dgvSupports.Rows(i).Cells(4).Value)
+                    Dim fth As Integer = CInt(dgvSupports.Rows(i).Cells(5).Value)
+                    Dim uth As Double = CDbl(dgvSupports.Rows(i).Cells(6).Value)
                     PrintLine(1, CStr(supNode) & ",  " & CStr(fx) & ",  " & ux.ToString("0.0##########") & ",  " & CStr(fy) & ",  " & uy.ToString("0.0##########") & ",  " & CStr(fth) & ",  " & uth.ToString("0.0##########"))
                 Next
 
                 ' 荷重データ
-                For ie = 0 To nLoad - 1
-                    nt = CInt(dgvLoads.Rows(ie).Cells(0).Value)
-                    tex = CDbl(dgvLoads.Rows(ie).Cells(1).Value)
-                    tey = CDbl(dgvLoads.Rows(ie).Cells(2).Value)
-                    tmt = CDbl(dgvLoads.Rows(ie).Cells(3).Value)
+                For i = 0 To nLoad - 1
+                    nt = CInt(dgvLoads.Rows(i).Cells(0).Value)
+                    tex = CDbl(dgvLoads.Rows(i).Cells(1).Value)
+                    tey = CDbl(dgvLoads.Rows(i).Cells(2).Value)
+                    tmt = CDbl(dgvLoads.Rows(i).Cells(3).Value)
                     PrintLine(1, CStr(nt) & ",  " & tex.ToString("0.00000e+00") & ",  " & tey.ToString("0.00000e+00") & ", " & tmt.ToString("0.00000e+00"))
                 Next
 
